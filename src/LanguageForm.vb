@@ -1,0 +1,6 @@
+''' <summary>
+''' OK and Cancel close the dialog through their designer DialogResult values.
+''' </summary>
+Public Class LanguageForm
+
+End Class
