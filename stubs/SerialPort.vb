@@ -30,6 +30,7 @@ Namespace Global.System.IO.Ports
         Private Declare Function NativePoll Lib "libc" Alias "poll" (ByRef fds As PollFd, ByVal nfds As UInteger, ByVal timeout As Integer) As Integer
         Private Declare Function tcgetattr Lib "libc" (ByVal fd As Integer, ByVal termios() As Byte) As Integer
         Private Declare Function tcsetattr Lib "libc" (ByVal fd As Integer, ByVal actions As Integer, ByVal termios() As Byte) As Integer
+        Private Declare Function tcflush Lib "libc" (ByVal fd As Integer, ByVal queue As Integer) As Integer
         Private Declare Sub cfmakeraw Lib "libc" (ByVal termios() As Byte)
         Private Declare Function cfsetspeed Lib "libc" (ByVal termios() As Byte, ByVal speed As UInteger) As Integer
 
@@ -68,8 +69,8 @@ Namespace Global.System.IO.Ports
                 cfsetspeed(termios, CUInt(BaudRate))
                 tcsetattr(fd, 0, termios)
             End If
-            DiscardInBuffer()
             m_Fd = fd
+            DiscardInBuffer()
             m_Stop = False
             m_Reader = New Threading.Thread(AddressOf ReadLoop)
             m_Reader.IsBackground = True
@@ -144,8 +145,12 @@ Namespace Global.System.IO.Ports
             End SyncLock
         End Function
 
+        ''' <summary>
+        ''' Drops what waits here and in the tty's own input queue.
+        ''' </summary>
         Public Sub DiscardInBuffer()
             SyncLock m_Received
+                If IsOpen Then tcflush(m_Fd, 0)
                 m_Received.Clear()
             End SyncLock
         End Sub

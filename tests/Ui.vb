@@ -68,3 +68,86 @@ Public Module Ui
         Return String.Join(", ", rows)
     End Function
 End Module
+
+''' <summary>
+''' Runs a command (the radio module's stand-in, or one that never answers) on a pseudo-terminal
+''' that the program lists as a serial port, and keeps what it prints to standard error.
+''' </summary>
+Public Class PtyPort
+    Implements IDisposable
+
+    Public Const Name As String = "/dev/ttyUSB7"
+    Public ReadOnly Commands As New List(Of String)
+    Private ReadOnly m_Socat As Process
+
+    Public Shared Function RadioModule(ByVal ParamArray registers() As String) As PtyPort
+        Return New PtyPort("mono " & Path.Combine(Folder, "RadioModule.exe") & " " & String.Join(" ", registers))
+    End Function
+
+    Public Sub New(ByVal command As String)
+        Dim info As New ProcessStartInfo("socat", "pty,link=" & Name & ",raw,echo=0 EXEC:""" & command & """")
+        info.UseShellExecute = False
+        info.RedirectStandardError = True
+        m_Socat = Process.Start(info)
+        AddHandler m_Socat.ErrorDataReceived, Sub(sender, e)
+                                                   SyncLock Commands
+                                                       If e.Data IsNot Nothing Then Commands.Add(e.Data)
+                                                   End SyncLock
+                                               End Sub
+        m_Socat.BeginErrorReadLine()
+        Dim started = Date.Now
+        While Not File.Exists(Name) And Date.Now < started.AddSeconds(10)
+            Threading.Thread.Sleep(50)
+        End While
+        If command.StartsWith("mono") Then
+            ' An AT command outside configuration mode gets no answer; once it is printed, the
+            ' module is listening.
+            Using probe As New FileStream(Name, FileMode.Open, FileAccess.Write)
+                probe.Write({65, 84, 13}, 0, 3)
+            End Using
+            While Log() = "" And Date.Now < started.AddSeconds(10)
+                Threading.Thread.Sleep(50)
+            End While
+            Commands.Clear()
+        End If
+    End Sub
+
+    Public Function Log() As String
+        SyncLock Commands
+            Return String.Join(" ", Commands)
+        End SyncLock
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Process.Start("kill", m_Socat.Id.ToString).WaitForExit()
+        m_Socat.WaitForExit()
+    End Sub
+End Class
+
+''' <summary>
+''' Each test starts the form afresh and leaves no files that the program writes at exit.
+''' </summary>
+Public MustInherit Class FormTest
+    Implements IDisposable
+
+    Protected ReadOnly LastConfig As String = Path.Combine(Folder, "_LastConfig.xml")
+    Protected ReadOnly PreferencesFile As String = Path.Combine(Folder, "_Preferences.xrf")
+
+    Public Sub New()
+        Messages.Clear()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        RfTool.My.MyProject.Forms.RfToolForm.Dispose()
+        File.Delete(LastConfig)
+        File.Delete(PreferencesFile)
+    End Sub
+
+    Protected Sub WriteLastConfig(ByVal channel As Integer, ByVal power As Integer)
+        File.WriteAllText(LastConfig, "<ConfigReport><Description>Saved</Description><Parameters>" &
+            "<Parameter><Name>S200</Name><Value>" & channel & "</Value></Parameter>" &
+            "<Parameter><Name>S210</Name><Value>1</Value></Parameter>" &
+            "<Parameter><Name>S220</Name><Value>" & power & "</Value></Parameter></Parameters></ConfigReport>")
+    End Sub
+
+End Class
