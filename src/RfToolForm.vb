@@ -1428,9 +1428,9 @@ Public Class RfToolForm
 #End Region
 
     Private Function GetShortFileName(ByVal FileName As String)
-        ' This returns the text after the last backslash, or the whole string when there is none.
-        ' For example, "C:\Cfg\a.xml" gives "a.xml".
-        Return FileName.Substring(FileName.LastIndexOf("\") + 1)
+        ' This returns the text after the last backslash or slash, or the whole string when there
+        ' is neither. For example, "C:\Cfg\a.xml" and "/cfg/a.xml" give "a.xml".
+        Return FileName.Substring(FileName.LastIndexOfAny({"\"c, "/"c}) + 1)
     End Function
 
     Private Sub ConfigReportEnable(ByVal Enable As Boolean)

@@ -2,7 +2,7 @@ Imports System.Reflection
 
 ''' <summary>
 ''' Starts the program's main form beside its data files, and answers its modal windows (message
-''' boxes, file dialogs, LanguageForm) as a user would, from a timer on the form's thread.
+''' boxes, file dialogs, LanguageForm) as a user would, from timers on the form's thread.
 ''' </summary>
 Public Module Ui
     Public ReadOnly Folder As String = Path.GetDirectoryName(GetType(RfToolForm).Assembly.Location)
@@ -18,14 +18,15 @@ Public Module Ui
     End Function
 
     ''' <summary>
-    ''' Runs action on the next window that opens over the main form.
+    ''' Runs action on the next window of this type (MessageBoxForm, the file dialogs' DialogForm,
+    ''' LanguageForm) that opens.
     ''' </summary>
-    Public Sub Answer(ByVal action As Action(Of Form))
+    Public Sub Answer(ByVal typeName As String, ByVal action As Action(Of Form))
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick,
             Sub()
                 For Each shown As Form In Application.OpenForms
-                    If Not TypeOf shown Is RfToolForm AndAlso shown.Visible Then
+                    If shown.GetType.Name = typeName AndAlso shown.Visible Then
                         timer.Dispose()
                         action(shown)
                         Return
@@ -36,7 +37,11 @@ Public Module Ui
     End Sub
 
     Private Function Field(ByVal owner As Object, ByVal name As String) As Object
-        Return owner.GetType.GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(owner)
+        Dim type As Type = owner.GetType
+        While type.GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance) Is Nothing
+            type = type.BaseType
+        End While
+        Return type.GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(owner)
     End Function
 
     ''' <summary>
@@ -44,20 +49,22 @@ Public Module Ui
     ''' </summary>
     Public Messages As New List(Of String)
     Public Sub AnswerMessage(ByVal reply As DialogResult)
-        Answer(Sub(box)
-                   Messages.Add(CStr(Field(box, "msgbox_text")))
-                   box.DialogResult = reply
-               End Sub)
+        Answer("MessageBoxForm", Sub(box)
+                                     Messages.Add(CStr(Field(box, "msgbox_text")))
+                                     box.DialogResult = reply
+                                 End Sub)
     End Sub
 
     ''' <summary>
-    ''' Types fileName into the next file dialog and clicks its Open or Save button.
+    ''' Types fileName into the open file dialog and clicks its Open or Save button.
     ''' </summary>
+    Public Sub TypeFile(ByVal dialog As FileDialog, ByVal fileName As String)
+        CType(Field(dialog, "fileNameComboBox"), ComboBox).Text = fileName
+        CType(Field(dialog, "openSaveButton"), Button).PerformClick()
+    End Sub
+
     Public Sub AnswerFile(ByVal dialog As FileDialog, ByVal fileName As String)
-        Answer(Sub(shown)
-                   CType(Field(dialog, "fileNameComboBox"), ComboBox).Text = fileName
-                   CType(Field(dialog, "openSaveButton"), Button).PerformClick()
-               End Sub)
+        Answer("DialogForm", Sub(shown) TypeFile(dialog, fileName))
     End Sub
 
     Public Function ReportRows(ByVal form As RfToolForm) As String
@@ -143,8 +150,8 @@ Public MustInherit Class FormTest
         File.Delete(PreferencesFile)
     End Sub
 
-    Protected Sub WriteLastConfig(ByVal channel As Integer, ByVal power As Integer)
-        File.WriteAllText(LastConfig, "<ConfigReport><Description>Saved</Description><Parameters>" &
+    Protected Sub WriteLastConfig(ByVal channel As Integer, ByVal power As Integer, Optional ByVal fileName As String = Nothing)
+        File.WriteAllText(If(fileName, LastConfig), "<ConfigReport><Description>Saved</Description><Parameters>" &
             "<Parameter><Name>S200</Name><Value>" & channel & "</Value></Parameter>" &
             "<Parameter><Name>S210</Name><Value>1</Value></Parameter>" &
             "<Parameter><Name>S220</Name><Value>" & power & "</Value></Parameter></Parameters></ConfigReport>")
