@@ -61,7 +61,6 @@ Public Class JobTests
         form.but_LoadXml.PerformClick()
         Assert.Equal({"The file cannot be loaded"}, Messages)
         Assert.Equal("Radio channel=2, Baud rate=19200, Output power=100", ReportRows(form))
-        File.Delete(loaded)
     End Sub
 
     <Fact>
@@ -86,7 +85,6 @@ Public Class JobTests
         AnswerFile(form.OpenFileDialog1, saved)
         form.but_LoadXml.PerformClick()
         Assert.Equal("Radio channel=3, Baud rate=19200, Output power=10", ReportRows(form))
-        File.Delete(saved)
     End Sub
 
     <Fact>

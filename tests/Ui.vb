@@ -142,11 +142,18 @@ Public MustInherit Class FormTest
 
     Public Sub New()
         Messages.Clear()
+        DeleteWrittenFiles()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         RfTool.My.MyProject.Forms.RfToolForm.Dispose()
-        File.Delete(LastConfig)
+        DeleteWrittenFiles()
+    End Sub
+
+    Private Sub DeleteWrittenFiles()
+        For Each written In Directory.GetFiles(Folder, "*.xml")
+            File.Delete(written)
+        Next
         File.Delete(PreferencesFile)
     End Sub
 
