@@ -1163,7 +1163,8 @@ Public Class RfToolForm
         lsv_ConfigReport.Columns.Add(GetTranslatedText("_Units"), 80, HorizontalAlignment.Left)
 
         Dim items = New List(Of ListViewItem)
-        For Each param In m_ConfigReport.Parameters
+        ' With no report loaded yet there are no parameters, and only the headers are relabelled.
+        For Each param In If(m_ConfigReport.Parameters, New ConfigReport.Parameter() {})
             Dim reg As Register = m_Config.GetRegisterByName(param.Name)
             thelistview = New ListViewItem(GetTranslatedText(reg.Text))
             thelistview.SubItems.Add(GetTranslatedText(reg.GetTextOfValue(param.Value)))

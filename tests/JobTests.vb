@@ -1,10 +1,7 @@
 Public Class JobTests
     Inherits FormTest
 
-    <Fact>
-    Public Sub LanguageChoiceRelabelsTheControlsTheTitleAndTheReport()
-        WriteLastConfig(3, 0)
-        Dim form = StartForm()
+    Private Shared Function ChooseItalian(ByVal form As RfToolForm) As List(Of String)
         Dim languages As New List(Of String)
         Answer("LanguageForm", Sub(shown)
                                    Dim dialog = CType(shown, LanguageForm)
@@ -14,11 +11,26 @@ Public Class JobTests
                                    dialog.but_OK.PerformClick()
                                End Sub)
         form.but_Tongue.PerformClick()
-        Assert.Equal({"English", "Italiano", "English"}, languages)
+        Return languages
+    End Function
+
+    <Fact>
+    Public Sub LanguageChoiceRelabelsTheControlsTheTitleAndTheReport()
+        WriteLastConfig(3, 0)
+        Dim form = StartForm()
+        Assert.Equal({"English", "Italiano", "English"}, ChooseItalian(form))
         Assert.Equal("Leggi", form.but_RetrieveModule.Text)
         Assert.Equal("< Indietro", form.but_Back.Text)
         Assert.EndsWith("(di base)", form.Text)
         Assert.Equal("Canale radio=3, Velocità=19200, Potenza in uscita=10", ReportRows(form))
+    End Sub
+
+    <Fact>
+    Public Sub LanguageChoiceWithNoReportRelabelsTheReportHeaders()
+        Dim form = StartForm()
+        ChooseItalian(form)
+        Assert.Equal({"Parametro", "Valore", "Unità"}, form.lsv_ConfigReport.Columns.Cast(Of ColumnHeader).Select(Function(c) c.Text))
+        Assert.Empty(form.lsv_ConfigReport.Items)
     End Sub
 
     <Fact>
@@ -155,11 +167,7 @@ Public Class JobTests
     Public Sub ExitAsksThenSavesTheReportAndPreferencesThatTheNextStartReads()
         WriteLastConfig(3, 0)
         Dim form = StartAdvanced()
-        Answer("LanguageForm", Sub(shown)
-                                   CType(shown, LanguageForm).cbx_Language.SelectedIndex = 1
-                                   CType(shown, LanguageForm).but_OK.PerformClick()
-                               End Sub)
-        form.but_Tongue.PerformClick()
+        ChooseItalian(form)
         form.cbx_ComPort.SelectedIndex = form.cbx_ComPort.Items.Count - 1
         Dim port As String = form.cbx_ComPort.Text
         form.cbx_RadioChannel.SelectedItem = "1"
