@@ -1266,6 +1266,8 @@ Public Class RfToolForm
                 'Carica le informazioni presenti nel file xml consone con il file xml della prima pagina
                 ShowReportPage()
                 UpdateConfigReport(False)
+                ' The first valid report enables the list, Program and Wizard.
+                UpdateControlsEnable()
             Else
                 MsgBox(GetTranslatedText("_ErrLoad"), CType(MsgBoxStyle.Exclamation, MsgBoxStyle))
             End If

@@ -59,11 +59,11 @@ Public Class JobTests
     Public Sub LoadXmlShowsTheReportAndAFileThatDoesNotLoadGivesAnError()
         Dim loaded As String = Path.Combine(Folder, "loaded.xml")
         WriteLastConfig(2, 1, loaded)
-        WriteLastConfig(3, 0)
         Dim form = StartAdvanced()
         AnswerFile(form.OpenFileDialog1, loaded)
         form.but_LoadXml.PerformClick()
         Assert.Equal("Radio channel=2, Baud rate=19200, Output power=100", ReportRows(form))
+        Assert.True(form.lsv_ConfigReport.Enabled And form.but_ProgramModule.Enabled And form.but_Wizard.Enabled)
         Assert.Equal("loaded.xml", form.lbl_XmlFileName.Text)
         Assert.Equal("Saved", form.txb_ConfigDescription.Text)
 
