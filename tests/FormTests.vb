@@ -26,8 +26,7 @@ Public Class ModuleTests
     <Fact>
     Public Sub RetrieveReadsTheModuleFromTheChosenPort()
         Using radio = PtyPort.RadioModule("S200=2", "S210=1", "S220=0")
-            Dim form = StartForm()
-            form.cbx_ComPort.SelectedItem = PtyPort.Name
+            Dim form = StartOn(False)
             form.but_RetrieveModule.PerformClick()
             Assert.Equal("+++ AT/S AT/V", radio.Log())
             Assert.Equal("Radio channel=2, Baud rate=19200, Output power=10", ReportRows(form))
@@ -36,13 +35,6 @@ Public Class ModuleTests
             Assert.True(form.but_ProgramModule.Enabled)
         End Using
     End Sub
-
-    Private Shared Function StartOn(ByVal advanced As Boolean) As RfToolForm
-        Dim form = StartForm()
-        form.cbx_ComPort.SelectedItem = PtyPort.Name
-        form.ckb_AdvancedMode.Checked = advanced
-        Return form
-    End Function
 
     <Fact>
     Public Sub ProgramInBaseModeWritesTheSafeValueThenTheCurrentValuesButNotTheBaudRate()

@@ -125,8 +125,7 @@ Public Class JobTests
     <Fact>
     Public Sub WizardInBaseModeRunsTheLastRouteFromTheCurrentReport()
         Using radio = PtyPort.RadioModule("S200=3", "S210=1", "S220=2")
-            Dim form = StartForm()
-            form.cbx_ComPort.SelectedItem = PtyPort.Name
+            Dim form = StartOn(False)
             form.but_RetrieveModule.PerformClick()
             form.but_Wizard.PerformClick()
             Assert.Equal("Output power", form.lbl_Step.Text)

@@ -157,6 +157,16 @@ Public MustInherit Class FormTest
         File.Delete(PreferencesFile)
     End Sub
 
+    ''' <summary>
+    ''' The form started with the pseudo-terminal's port chosen, in base or advanced mode.
+    ''' </summary>
+    Protected Shared Function StartOn(ByVal advanced As Boolean) As RfToolForm
+        Dim form = StartForm()
+        form.cbx_ComPort.SelectedItem = PtyPort.Name
+        form.ckb_AdvancedMode.Checked = advanced
+        Return form
+    End Function
+
     Protected Sub WriteLastConfig(ByVal channel As Integer, ByVal power As Integer, Optional ByVal fileName As String = Nothing)
         File.WriteAllText(If(fileName, LastConfig), "<ConfigReport><Description>Saved</Description><Parameters>" &
             "<Parameter><Name>S200</Name><Value>" & channel & "</Value></Parameter>" &
