@@ -88,6 +88,14 @@ Namespace Global.System.IO.Ports
             m_Fd = -1
         End Sub
 
+        ''' <summary>
+        ''' The form's components dispose of the port with the form, which closes it.
+        ''' </summary>
+        Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+            Close()
+            MyBase.Dispose(disposing)
+        End Sub
+
         Private Sub ReadLoop()
             Dim chunk(255) As Byte
             Dim fds As PollFd
