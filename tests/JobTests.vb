@@ -49,17 +49,11 @@ Public Class JobTests
         Assert.False(form.but_LoadXml.Enabled Or form.but_ProgramModule.Enabled)
     End Sub
 
-    Private Shared Function StartAdvanced() As RfToolForm
-        Dim form = StartForm()
-        form.ckb_AdvancedMode.Checked = True
-        Return form
-    End Function
-
     <Fact>
     Public Sub LoadXmlShowsTheReportAndAFileThatDoesNotLoadGivesAnError()
         Dim loaded As String = Path.Combine(Folder, "loaded.xml")
         WriteLastConfig(2, 1, loaded)
-        Dim form = StartAdvanced()
+        Dim form = StartOn(True)
         AnswerFile(form.OpenFileDialog1, loaded)
         form.but_LoadXml.PerformClick()
         Assert.Equal("Radio channel=2, Baud rate=19200, Output power=100", ReportRows(form))
@@ -79,7 +73,7 @@ Public Class JobTests
     Public Sub SaveAsAsksForAnEmptyDescriptionRefusesAProgramFileAndWritesAReportThatLoadsAgain()
         Dim saved As String = Path.Combine(Folder, "saved.xml")
         WriteLastConfig(3, 0)
-        Dim form = StartAdvanced()
+        Dim form = StartOn(True)
         File.Delete(LastConfig)
         form.txb_ConfigDescription.Text = ""
         AnswerMessage(DialogResult.Yes)
@@ -102,7 +96,7 @@ Public Class JobTests
     <Fact>
     Public Sub WizardInAdvancedModeForcesTheRouteValuesAndHidesLockedValues()
         WriteLastConfig(3, 0)
-        Dim form = StartAdvanced()
+        Dim form = StartOn(True)
         form.but_Wizard.PerformClick()
         Assert.Equal({"Long range"}, form.cbx_Step.Items.Cast(Of String))
         form.but_Next.PerformClick()
@@ -142,7 +136,7 @@ Public Class JobTests
     <Fact>
     Public Sub RadioChannelComboListsTheUnlockedChannelsAndChangesTheReport()
         WriteLastConfig(3, 2)
-        Dim form = StartAdvanced()
+        Dim form = StartOn(True)
         Assert.Equal({"1", "2", "3"}, form.cbx_RadioChannel.Items.Cast(Of String))
         form.cbx_RadioChannel.SelectedItem = "1"
         Assert.Equal("Radio channel=1, Baud rate=19200, Output power=500", ReportRows(form))
@@ -165,7 +159,7 @@ Public Class JobTests
     <Fact>
     Public Sub ExitAsksThenSavesTheReportAndPreferencesThatTheNextStartReads()
         WriteLastConfig(3, 0)
-        Dim form = StartAdvanced()
+        Dim form = StartOn(True)
         ChooseItalian(form)
         form.cbx_ComPort.SelectedIndex = form.cbx_ComPort.Items.Count - 1
         Dim port As String = form.cbx_ComPort.Text

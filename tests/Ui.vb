@@ -158,7 +158,7 @@ Public MustInherit Class FormTest
     End Sub
 
     ''' <summary>
-    ''' The form started with the pseudo-terminal's port chosen, in base or advanced mode.
+    ''' The form started in base or advanced mode, with the pseudo-terminal's port chosen when it is there.
     ''' </summary>
     Protected Shared Function StartOn(ByVal advanced As Boolean) As RfToolForm
         Dim form = StartForm()
