@@ -447,8 +447,7 @@ Public Class RfToolForm
         ' The rate is applied while the port is closed. NewBaudrate is the register value's text,
         ' converted implicitly, so it has to be a plain number.
         SerialPort.BaudRate = NewBaudrate
-        TryOpenSerialPort()
-        Return True
+        Return TryOpenSerialPort()
     End Function
 
     Private Function TryBaudRate(ByVal BaudRate As String) As Boolean
@@ -574,8 +573,9 @@ Public Class RfToolForm
                 ' reason the click handlers check m_Busy before starting work.
                 My.Application.DoEvents()
             Loop While Timer1.Enabled
-            Return TransmitResult.Timeout
         End If
+        ' A closed port, such as one that could not be reopened at a new rate, sends nothing.
+        Return TransmitResult.Timeout
     End Function
 
     '******************************************************************************

@@ -74,6 +74,18 @@ Public Class ModuleTests
             form.but_ProgramModule.PerformClick()
             Assert.Equal("Module not found", form.txb_Message.Text)
             Assert.Equal(Drawing.Color.Red.ToArgb, LedColor(form).ToArgb)
+
+            ' The port is unplugged while the first baud rate waits, so it cannot be reopened at
+            ' the next one.
+            Dim unplug As New Timer With {.Interval = 100}
+            AddHandler unplug.Tick, Sub()
+                                        unplug.Dispose()
+                                        File.Delete(PtyPort.Name)
+                                    End Sub
+            unplug.Start()
+            form.but_RetrieveModule.PerformClick()
+            Assert.Equal("Module not found", form.txb_Message.Text)
+            Assert.Equal(Drawing.Color.Red.ToArgb, LedColor(form).ToArgb)
         End Using
     End Sub
 
