@@ -189,7 +189,8 @@ Public Class RfToolForm
             End If
         Next
 
-        cbx_ComPort.SelectedIndex = SelectedIndex
+        ' A computer without serial ports leaves the combo empty, with nothing to select.
+        If cbx_ComPort.Items.Count > 0 Then cbx_ComPort.SelectedIndex = SelectedIndex
 
         'disabilita la combo COM quando è presente un solo elemento
         If cbx_ComPort.Items.Count = 1 Then
