@@ -944,7 +944,8 @@ Public Class RfToolForm
         m_ComboCommentList.Clear()
         Dim counter As Integer = 0
 
-        Dim DefaultIndex As Integer
+        ' -1 stands for no selection when every value is locked.
+        Dim DefaultIndex As Integer = -1
         Dim bShowFirstItem As Boolean
         If ckb_AdvancedMode.Checked Then
             bShowFirstItem = Not m_Config.WizardRoutes(m_WizardRouteIndex).WizardSteps(m_CurrentStepIndex).Traversed
@@ -1016,14 +1017,15 @@ Public Class RfToolForm
                 'Configura lo step successivo nella combo
                 m_CurrentStepIndex += 1
                 OnStepChanged()
-
-                ' On the last step End replaces Next, and End commits that step.
-                If m_CurrentStepIndex = m_Config.WizardRoutes(m_WizardRouteIndex).WizardSteps.GetUpperBound(0) Then
-                    but_Next.Visible = False
-                    but_End.Visible = True
-                    but_End.Focus()
-                End If
             End If
+        End If
+
+        ' On the last step End replaces Next, and End commits that step. A route of one step
+        ' reaches it from the route page.
+        If m_CurrentStepIndex = m_Config.WizardRoutes(m_WizardRouteIndex).WizardSteps.GetUpperBound(0) Then
+            but_Next.Visible = False
+            but_End.Visible = True
+            but_End.Focus()
         End If
     End Sub
 

@@ -117,6 +117,23 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub WizardShowsEndOnARouteOfOneStepAndSelectsNothingWhenEveryValueIsLocked()
+        WriteLastConfig(3, 0)
+        Dim form = StartOn(True)
+        Dim config As RfToolConfig = Field(form, "m_Config")
+        Dim channel = config.GetRegisterByName("S200")
+        For i = 0 To 2
+            channel.PossibleValues(i).LockConditions = channel.PossibleValues(3).LockConditions
+        Next
+        config.WizardRoutes(0).WizardSteps = {config.WizardRoutes(0).WizardSteps(1)}
+        form.but_Wizard.PerformClick()
+        form.but_Next.PerformClick()
+        Assert.Equal("Radio channel", form.lbl_Step.Text)
+        Assert.Empty(form.cbx_Step.Items)
+        Assert.True(form.but_End.Visible)
+    End Sub
+
+    <Fact>
     Public Sub WizardInBaseModeRunsTheLastRouteFromTheCurrentReport()
         Using radio = PtyPort.RadioModule("S200=3", "S210=1", "S220=2")
             Dim form = StartOn(False)

@@ -36,7 +36,7 @@ Public Module Ui
         timer.Start()
     End Sub
 
-    Private Function Field(ByVal owner As Object, ByVal name As String) As Object
+    Public Function Field(ByVal owner As Object, ByVal name As String) As Object
         Dim type As Type = owner.GetType
         While type.GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance) Is Nothing
             type = type.BaseType
