@@ -10,6 +10,15 @@ Public Class XmlLanguageReader
          Me.XmlResolver = Nothing
       End Sub
 
+      ' Skip and ReadElementString leave the reader on the node after the element; when that is
+      ' the next element itself, it must be tested before reading on.
+      Private m_OnNextNode As Boolean
+
+      Public Overrides Function ReadElementString() As String
+         ReadElementString = MyBase.ReadElementString()
+         m_OnNextNode = True
+      End Function
+
       ''' <summary>
       ''' Moves forward only, so it finds a section only if it comes after the current position;
       ''' returns False at end of file.
@@ -26,7 +35,8 @@ Public Class XmlLanguageReader
 
       Public Function GoToSection(ByVal SectionName As String, ByVal AttributeName As String, ByVal AttributeValue As String) As Boolean
          While Not Me.EOF
-            Me.Read()
+            If Not m_OnNextNode Then Me.Read()
+            m_OnNextNode = False
             ' An element with no attributes is not a match and is not skipped; reading continues
             ' into its children.
             If Me.NodeType = XmlNodeType.Element And Me.Name = SectionName And Me.HasAttributes Then
@@ -36,6 +46,7 @@ Public Class XmlLanguageReader
                   ' Skips this element's whole subtree, so nested elements with the same name are
                   ' never tested.
                   Me.Skip()
+                  m_OnNextNode = True
                End If
             End If
          End While
@@ -50,7 +61,8 @@ Public Class XmlLanguageReader
          Dim anError As Boolean
 
          While Not Me.EOF
-            anError = Me.Read()
+            anError = m_OnNextNode OrElse Me.Read()
+            m_OnNextNode = False
             If Not anError Then
                Return False
             End If

@@ -41,8 +41,8 @@ Public Class RuleTests
         Dim fileName As String = Path.Combine(Folder, "languages.xml")
         File.WriteAllText(fileName, "<Languages>" & vbLf &
             "<Language Code=""ENG"" Name=""English"">" & vbLf & "<Message Tag=""_A"">One</Message>" & vbLf &
-            "<Language Code=""ITA"" Name=""Nested"" />" & vbLf & "</Language>" & vbLf &
-            "<Language Code=""ITA"" Name=""Italiano"">" & vbLf & "<Message Tag=""_A"">Uno</Message>" & vbLf &
+            "<Language Code=""ITA"" Name=""Nested"" />" & vbLf & "</Language>" &
+            "<Language Code=""ITA"" Name=""Italiano"">" & vbLf & "<Message Tag=""_A"">Uno</Message>" &
             "<Message Tag=""_B"">Due</Message>" & vbLf & "</Language>" & vbLf &
             "<Language Code=""FRA"" Name=""Français"">" & vbLf & "<Message Tag=""_A"">Un</Message>" & vbLf & "</Language>" & vbLf &
             "</Languages>")
