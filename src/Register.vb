@@ -91,7 +91,7 @@ Public Class Register
             If aPossibleValue.Value = Value Then Return aPossibleValue.Text
         Next
 
-        Return -1
+        Return Nothing
     End Function
     Public Function GetTextOfCurrentValue() As String
         Return GetTextOfValue(CurrentValue)

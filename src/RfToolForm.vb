@@ -281,9 +281,9 @@ Public Class RfToolForm
 
         Dim serializer As New Xml.Serialization.XmlSerializer(m_Preferences.GetType) 'costruisce descrittore serializzazione
         Try
-            Dim textReader As New System.IO.StreamReader(FullPath(PREFERENCES_FILENAME)) 'apre il file in lettura
-            m_Preferences = serializer.Deserialize(textReader) 'deserializza il contenuto
-            textReader.Close()
+            Using textReader As New System.IO.StreamReader(FullPath(PREFERENCES_FILENAME)) 'apre il file in lettura
+                m_Preferences = serializer.Deserialize(textReader) 'deserializza il contenuto
+            End Using
         Catch ex As Exception
             ' A missing or unreadable preferences file leaves defaults with language "ENG".
             m_Preferences.LanguageCode = "ENG"
@@ -301,6 +301,7 @@ Public Class RfToolForm
         ' raises out of Load.
         textReader = New System.IO.StreamReader(FullPath(GLOBALCONFIG_FILENAME)) 'apre il file in lettura
         m_Config = serializer.Deserialize(textReader) 'deserializza il contenuto
+        textReader.Close()
 
         SetLanguage(m_Preferences.LanguageCode)
     End Sub
@@ -1092,16 +1093,23 @@ Public Class RfToolForm
     ''' </summary>
     Private Function LoadConfigReportFromXmlFile(ByVal XmlFileName As String) As Boolean
         Dim serializer As New Xml.Serialization.XmlSerializer(m_ConfigReport.GetType)
+        Dim PreviousReport As ConfigReport = m_ConfigReport
         Try
-            Dim reader As New System.IO.StreamReader(XmlFileName)
-            m_ConfigReport = serializer.Deserialize(reader)
-            reader.Close()
+            Using reader As New System.IO.StreamReader(XmlFileName)
+                m_ConfigReport = serializer.Deserialize(reader)
+            End Using
+            FillRegistersFromConfigReport()
             txb_ConfigDescription.Text = m_ConfigReport.Description
             m_IsReportValid = True
-            FillRegistersFromConfigReport()
             lbl_XmlFileName.Text = GetShortFileName(XmlFileName)
             Return True
         Catch ex As Exception
+            ' A report that names a register unknown to the configuration gives way to the
+            ' previous one, and the registers that it changed are filled from that again.
+            If m_ConfigReport IsNot PreviousReport Then
+                m_ConfigReport = PreviousReport
+                If m_IsReportValid Then FillRegistersFromConfigReport()
+            End If
             Return False
         End Try
     End Function
@@ -1236,12 +1244,12 @@ Public Class RfToolForm
 
     Private Sub SaveFileDialog1_FileOk(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles SaveFileDialog1.FileOk
         Dim ShortFileName As String = GetShortFileName(SaveFileDialog1.FileName)
-        ' The program's own files cannot be chosen as a save target. The comparison is
-        ' case-sensitive.
-        If ShortFileName = GLOBALCONFIG_FILENAME _
-            Or ShortFileName = LANGUAGES_FILENAME _
-            Or ShortFileName = PREFERENCES_FILENAME _
-            Or ShortFileName = LASTCONFIG_FILENAME _
+        ' The program's own files cannot be chosen as a save target. The comparison ignores case,
+        ' as Windows file names do.
+        If String.Equals(ShortFileName, GLOBALCONFIG_FILENAME, StringComparison.OrdinalIgnoreCase) _
+            Or String.Equals(ShortFileName, LANGUAGES_FILENAME, StringComparison.OrdinalIgnoreCase) _
+            Or String.Equals(ShortFileName, PREFERENCES_FILENAME, StringComparison.OrdinalIgnoreCase) _
+            Or String.Equals(ShortFileName, LASTCONFIG_FILENAME, StringComparison.OrdinalIgnoreCase) _
         Then
             SaveFileDialog1.FileName = "*.xml"
             MsgBox(GetTranslatedText("_ChooseDifferentFileName"))
@@ -1417,7 +1425,7 @@ Public Class RfToolForm
 #Region "Mostra Sito Internet"
 
     Private Sub pcb_CompanyLogo_MouseEnter(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pcb_CompanyLogo.MouseEnter
-        Dim tooltip As New ToolTip
+        Static tooltip As New ToolTip
         tooltip.SetToolTip(pcb_CompanyLogo, m_Config.Setup.WebURL)
     End Sub
 
