@@ -124,10 +124,10 @@ Public Class RfToolForm
 
     Private Sub FillComboSerialPort()
         Dim SelectedIndex As Integer = 0
-        Dim Tmp As Integer
+        Dim PortIndex As Integer
         Dim DeviceName As String
 
-        Dim UsbPorts As New List(Of String)
+        Dim AllPorts As New List(Of String)
         Dim SerialPorts As New List(Of String)
 
         'Estrae tutti gli ID delle porte seriali presente nel PC (eliminando un eventuale carattere finale non numerico)
@@ -138,11 +138,11 @@ Public Class RfToolForm
             Else
                 DeviceName = scannedPort
             End If
-            UsbPorts.Add(DeviceName)
+            AllPorts.Add(DeviceName)
         Next
 
         'Estrae solo gli ID delle porte seriali native o con hub USB esterno
-        For Each DeviceName In UsbPorts
+        For Each DeviceName In AllPorts
             ' Four-character names come first and longer ones after; names shorter than four are
             ' dropped. The combo is Sorted, so each group is ordered alphabetically. For example,
             ' COM12, COM3, COM10, COM7 give COM3, COM7, COM10, COM12.
@@ -160,7 +160,7 @@ Public Class RfToolForm
         cbx_ComPort.Items.Clear()
 
         'Estrae solo gli ID delle porte seriali USB
-        For Each DeviceName In UsbPorts
+        For Each DeviceName In AllPorts
             If DeviceName.Length > 4 Then
                 cbx_ComPort.Items.Add(DeviceName)
             End If
@@ -180,12 +180,12 @@ Public Class RfToolForm
         'Scorre le COM (prima quelle native, poi quelle USB) evidenziandone una pre-selezionata
         For Each DeviceName In SerialPorts
             cbx_ComPort.Items.Add(DeviceName)
-            ' Tmp stops counting at the saved port, so SelectedIndex is its position. With no
-            ' match the first port is selected.
+            ' PortIndex stops counting at the saved port, so SelectedIndex is its position. With
+            ' no match the first port is selected.
             If DeviceName = m_Preferences.SerialPortName Then
-                SelectedIndex = Tmp
+                SelectedIndex = PortIndex
             Else
-                Tmp = Tmp + 1
+                PortIndex = PortIndex + 1
             End If
         Next
 
@@ -424,10 +424,10 @@ Public Class RfToolForm
         If myLanguageForm.ShowDialog = Windows.Forms.DialogResult.OK Then
             ' m_Languages and the combo were filled in the same order, so the combo index maps
             ' straight to a language.
-            Dim sourceCode = m_Languages(myLanguageForm.cbx_Language.SelectedIndex).Code
-            If sourceCode <> m_Preferences.LanguageCode Then
-                m_Preferences.LanguageCode = sourceCode
-                SetLanguage(sourceCode)
+            Dim NewLanguageCode = m_Languages(myLanguageForm.cbx_Language.SelectedIndex).Code
+            If NewLanguageCode <> m_Preferences.LanguageCode Then
+                m_Preferences.LanguageCode = NewLanguageCode
+                SetLanguage(NewLanguageCode)
                 ' On the report page the list and channel combo are rebuilt. On the wizard page
                 ' the current step or route list is redrawn in the new language.
                 If gbx_ConfigReport.Visible Then
@@ -617,15 +617,15 @@ Public Class RfToolForm
         If m_DisableRxEvent Then Return
         Dim RcvDatas As String
         Dim LocalBuffer As String
-        Dim HteArray As Byte
+        Dim RcvChar As Byte
         RcvDatas = ""
 
         While SerialPort.BytesToRead <> 0
 
-            HteArray = SerialPort.ReadChar 'il carattere successivo presente nel buffer di ricezione
-            LocalBuffer = Chr(HteArray)
+            RcvChar = SerialPort.ReadChar 'il carattere successivo presente nel buffer di ricezione
+            LocalBuffer = Chr(RcvChar)
             RcvDatas = RcvDatas & LocalBuffer
-            If HteArray = 13 Then RcvDatas = RcvDatas & vbLf
+            If RcvChar = 13 Then RcvDatas = RcvDatas & vbLf
         End While
         ' Only the first two characters of each received burst are kept, and the polling loops in
         ' Transmit compare them with "OK" and "ER". ReceivedBytesThreshold is 2, so this handler
@@ -947,11 +947,11 @@ Public Class RfToolForm
 
         ' -1 stands for no selection when every value is locked.
         Dim DefaultIndex As Integer = -1
-        Dim bShowFirstItem As Boolean
+        Dim bShowDefaultItem As Boolean
         If ckb_AdvancedMode.Checked Then
-            bShowFirstItem = Not m_Config.WizardRoutes(m_WizardRouteIndex).WizardSteps(m_CurrentStepIndex).Traversed
+            bShowDefaultItem = Not m_Config.WizardRoutes(m_WizardRouteIndex).WizardSteps(m_CurrentStepIndex).Traversed
         Else
-            bShowFirstItem = False
+            bShowDefaultItem = False
         End If
 
         ' This large sentinel makes the first unlocked value always the nearest so far. The
@@ -975,7 +975,7 @@ Public Class RfToolForm
         ' An unvisited step in advanced mode shows the default. Otherwise the combo reselects the
         ' step's stored value in advanced mode or the register's current value in base mode. It
         ' falls back to the default when that value is locked or absent.
-        If bShowFirstItem Then
+        If bShowDefaultItem Then
             cbx_Step.SelectedIndex = DefaultIndex
         Else
             Dim SearchedValue As Integer
@@ -1164,7 +1164,7 @@ Public Class RfToolForm
 
     Private Sub DisplayConfigReport()
         Dim counter As Integer
-        Dim thelistview As ListViewItem
+        Dim theItem As ListViewItem
 
         ' Clear also removes the columns, so they are re-added with translated headers.
         lsv_ConfigReport.Clear()
@@ -1177,10 +1177,10 @@ Public Class RfToolForm
         ' With no report loaded yet there are no parameters, and only the headers are relabelled.
         For Each param In If(m_ConfigReport.Parameters, New ConfigReport.Parameter() {})
             Dim reg As Register = m_Config.GetRegisterByName(param.Name)
-            thelistview = New ListViewItem(GetTranslatedText(reg.Text))
-            thelistview.SubItems.Add(GetTranslatedText(reg.GetTextOfValue(param.Value)))
-            thelistview.SubItems.Add(reg.Units)
-            items.Add(thelistview)
+            theItem = New ListViewItem(GetTranslatedText(reg.Text))
+            theItem.SubItems.Add(GetTranslatedText(reg.GetTextOfValue(param.Value)))
+            theItem.SubItems.Add(reg.Units)
+            items.Add(theItem)
         Next
         lsv_ConfigReport.Items.AddRange(items.ToArray)
 
@@ -1496,8 +1496,8 @@ Public Class RfToolForm
 
                 ' The AT/S reply is split on CR into "Name=Value" lines. Only names known to
                 ' m_Config update a register; other lines are ignored.
-                For Each triple In StringConfig.Split(vbCr)
-                    Dim couple As String() = triple.Split("=")
+                For Each RegisterLine In StringConfig.Split(vbCr)
+                    Dim couple As String() = RegisterLine.Split("=")
                     Dim reg = m_Config.GetRegisterByName(couple(0))
                     If reg IsNot Nothing Then
                         reg.CurrentValue = couple(1)

@@ -58,12 +58,12 @@ Public Class XmlLanguageReader
       ''' an end tag with another name, which means the enclosing section has ended.
       ''' </summary>
       Public Function ReadNextElement(ByVal ElemName As String) As Boolean
-         Dim anError As Boolean
+         Dim NodeRead As Boolean
 
          While Not Me.EOF
-            anError = m_OnNextNode OrElse Me.Read()
+            NodeRead = m_OnNextNode OrElse Me.Read()
             m_OnNextNode = False
-            If Not anError Then
+            If Not NodeRead Then
                Return False
             End If
 
