@@ -87,7 +87,7 @@ Public Class RfToolForm
     End Function
 
     'Ritorna il valore corrente di un registro Digi
-    Public Function GetRegisterValue(ByVal RegisterName) As Integer
+    Public Function GetRegisterValue(ByVal RegisterName As String) As Integer
         ' The register name must exist in m_Config. GetRegisterByName returns Nothing otherwise,
         ' as the check in RetrieveModuleConfiguration shows.
         Return m_Config.GetRegisterByName(RegisterName).CurrentValue
@@ -495,7 +495,7 @@ Public Class RfToolForm
                     Result = True
                 Else
                     'Prova tutti gli altri baudrate
-                    For i As Object = 0 To reg.PossibleValues.GetUpperBound(0)
+                    For i As Integer = 0 To reg.PossibleValues.GetUpperBound(0)
                         If i <> reg.GetDefaultValueIndex Then
                             If TryBaudRate(reg.PossibleValues(i).Text) Then
                                 Result = True
@@ -638,7 +638,7 @@ Public Class RfToolForm
 
     'Invia una stringa sulla seriale, attende la risposta e la ritorna in output
     Public Function TransmitAndReceive(ByVal TxText As String) As String
-        Dim StartTickCount
+        Dim StartTickCount As Integer
         m_DisableRxEvent = True
         SerialPort.DiscardInBuffer()
         SerialPort.Write(TxText)
@@ -1441,7 +1441,7 @@ Public Class RfToolForm
 
 #End Region
 
-    Private Function GetShortFileName(ByVal FileName As String)
+    Private Function GetShortFileName(ByVal FileName As String) As String
         ' This returns the text after the last backslash or slash, or the whole string when there
         ' is neither. For example, "C:\Cfg\a.xml" and "/cfg/a.xml" give "a.xml".
         Return FileName.Substring(FileName.LastIndexOfAny({"\"c, "/"c}) + 1)

@@ -115,7 +115,7 @@ Public Class XmlLanguageReader
       Return theReader.GoToSection(SectionName, AttributeName, AttributeValue)
    End Function
 
-   Public Function GoToSection(ByVal SectionName As String) As Object
+   Public Function GoToSection(ByVal SectionName As String) As Boolean
       Return theReader.GoToSection(SectionName)
    End Function
 
