@@ -309,7 +309,7 @@ Public Class RfToolForm
     Private Sub OneRfWizzForm_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         ' Yes saves the report as the last configuration, only if it is valid, and then the
         ' preferences. No cancels closing.
-        If MsgBox(GetTranslatedText("_CancelConfirm"), CType(MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, MsgBoxStyle)) = MsgBoxResult.Yes Then
+        If MsgBox(GetTranslatedText("_CancelConfirm"), MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2) = MsgBoxResult.Yes Then
             If m_IsReportValid Then
                 SaveConfigReport(FullPath(LASTCONFIG_FILENAME))
             End If
@@ -1003,7 +1003,7 @@ Public Class RfToolForm
 
         If IsFirstStep() Then
             'Memorizza l'indice della ComboStep in m_WizardRouteIndex e configura la combo dei passi
-            m_WizardRouteIndex = CInt(cbx_Step.SelectedIndex)
+            m_WizardRouteIndex = cbx_Step.SelectedIndex
             SetForcedValues()
             m_CurrentStepIndex = 0
 
@@ -1280,7 +1280,7 @@ Public Class RfToolForm
                 ' The first valid report enables the list, Program and Wizard.
                 UpdateControlsEnable()
             Else
-                MsgBox(GetTranslatedText("_ErrLoad"), CType(MsgBoxStyle.Exclamation, MsgBoxStyle))
+                MsgBox(GetTranslatedText("_ErrLoad"), MsgBoxStyle.Exclamation)
             End If
         End If
     End Sub
