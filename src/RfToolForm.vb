@@ -540,22 +540,12 @@ Public Class RfToolForm
     '********************************************************
     Private Function Transmit(ByVal Source() As Byte, ByVal Count As Byte, ByVal AcceptAnyAnswer As Boolean) As TransmitResult
         If SerialPort.IsOpen Then
-            Dim tmpChar As Byte
-            Dim gBufferTemp() As Byte = New Byte(256) {}
-            Dim TxCount As Short = 0
-
-            For i As Short = 0 To Count - 1
-                tmpChar = Source(i)
-                gBufferTemp(TxCount) = tmpChar
-                TxCount = TxCount + 1
-            Next
-
             ' Input is discarded and m_LastAnswer cleared before writing, so a reply left from an
             ' earlier command cannot be taken as this command's answer.
             SerialPort.DiscardInBuffer()
             m_LastAnswer = ""
             Timer1.Enabled = False
-            SerialPort.Write(gBufferTemp, 0, TxCount)
+            SerialPort.Write(Source, 0, Count)
             ' The timer starts after the write. Timer1_Tick only disables it, which ends the
             ' polling loop below after RX_TIMEOUT_MS.
             Timer1.Interval = RX_TIMEOUT_MS
@@ -586,12 +576,10 @@ Public Class RfToolForm
     '******************************************************************************
     Private Function Transmit(ByVal Source As String, ByVal AcceptAnyAnswer As Boolean) As TransmitResult
         'Copia i caratteri della stringa di input nel buffer gBufferTx
-        Dim ArraySource() As Char = Source.ToCharArray
-
         ' Source must fit in gBufferTx, which holds 257 bytes. Each character is sent as its Asc
         ' code.
         For i As Short = 0 To Source.Length - 1
-            gBufferTx(i) = Asc(ArraySource(i))
+            gBufferTx(i) = Asc(Source(i))
         Next
 
         'Ritenta fino a 3 invii se non accetta l'ack/nack ricevuto
@@ -616,15 +604,13 @@ Public Class RfToolForm
         ' bytes in the buffer for ReadExisting instead of consuming them.
         If m_DisableRxEvent Then Return
         Dim RcvDatas As String
-        Dim LocalBuffer As String
         Dim RcvChar As Byte
         RcvDatas = ""
 
         While SerialPort.BytesToRead <> 0
 
             RcvChar = SerialPort.ReadChar 'il carattere successivo presente nel buffer di ricezione
-            LocalBuffer = Chr(RcvChar)
-            RcvDatas = RcvDatas & LocalBuffer
+            RcvDatas = RcvDatas & Chr(RcvChar)
             If RcvChar = 13 Then RcvDatas = RcvDatas & vbLf
         End While
         ' Only the first two characters of each received burst are kept, and the polling loops in
