@@ -228,7 +228,7 @@ Public Class RfToolForm
         ConfigFromXml()
 
         'Titolo dell'applicazione
-        If m_Config.Setup.FormTitle Is Nothing = False And m_Config.Setup.FormTitle <> "" Then
+        If m_Config.Setup.FormTitle IsNot Nothing And m_Config.Setup.FormTitle <> "" Then
             Me.Text = m_Config.Setup.FormTitle
         End If
         ' Version parts are padded to two digits, so 1.2.3 gives "01.02.03".
@@ -239,10 +239,10 @@ Public Class RfToolForm
         UpdateTitle()
 
         'Logo nella barra del titolo
-        If m_Config.Setup.CompanyLogoFileName Is Nothing = False And m_Config.Setup.CompanyLogoFileName <> "" Then
+        If m_Config.Setup.CompanyLogoFileName IsNot Nothing And m_Config.Setup.CompanyLogoFileName <> "" Then
             pcb_CompanyLogo.Image = Bitmap.FromFile(m_Config.Setup.CompanyLogoFileName)
         End If
-        If m_Config.Setup.PanelLogoColorName Is Nothing = False And m_Config.Setup.PanelLogoColorName <> "" Then
+        If m_Config.Setup.PanelLogoColorName IsNot Nothing And m_Config.Setup.PanelLogoColorName <> "" Then
             pan_CompanyLogo.BackColor = Color.FromName(m_Config.Setup.PanelLogoColorName)
         End If
 
@@ -444,7 +444,7 @@ Public Class RfToolForm
     'Imposta il baudrate alla seriale      
     '******************************************
     Private Function SerialPortSetBaudRate(ByVal NewBaudrate As String) As Boolean
-        If SerialPort.IsOpen = True Then SerialPort.Close()
+        If SerialPort.IsOpen Then SerialPort.Close()
 
         ' The rate is applied while the port is closed. NewBaudrate is the register value's text,
         ' converted implicitly, so it has to be a plain number.
@@ -667,7 +667,7 @@ Public Class RfToolForm
             ' Once S210 is accepted the module talks at the new rate, so the local port is
             ' reopened at that rate before the next command.
             If theRegister.Name = "S210" Then
-                If SerialPortSetBaudRate(theRegister.GetTextOfValue(theValue)) = False Then Return False
+                If Not SerialPortSetBaudRate(theRegister.GetTextOfValue(theValue)) Then Return False
             End If
             Return True
         Else

@@ -99,7 +99,7 @@ Public Class XmlLanguageReader
       ' The reader cannot rewind, so searching from the start reopens the file; Close clears the
       ' file name that this needs.
       If FromBOF Then
-         If Not (theReader Is Nothing) Then
+         If theReader IsNot Nothing Then
             theReader.Close()
          End If
 
